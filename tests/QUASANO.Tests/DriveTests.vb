@@ -47,6 +47,21 @@ Public Class DriveTests
     End Sub
 
     <Test>
+    Public Sub WithNoDriveTheLoadTestRunsUntilStoppedAndCancelLeavesItIdle()
+        Dim f = Open()
+        Start(f, "Cancel")
+        Assert.That(Messages.Single(), Does.Contain("CPUとメモリの負荷テスト"))
+        Assert.That(f.TextBox2.Text, Does.Not.Contain("Overheating"))
+        Start(f, tick:=Function()
+                           If f.Button1_Start.Text <> "Stop" Then Return False
+                           f.Button1_Start.PerformClick()
+                           Return True
+                       End Function)
+        Assert.That(f.TextBox2.Text, Does.Contain("-- Overheating Operation! --"))
+        Assert.That(f.Button1_Start.Text, [Is].EqualTo("Start"))
+    End Sub
+
+    <Test>
     Public Sub CtrlASelectsTheWholeLog()
         Dim f = Open()
         f.TextBox2.AppendText("line one" & vbCrLf & "line two")
