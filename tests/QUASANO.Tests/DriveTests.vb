@@ -1,11 +1,5 @@
 Public Class DriveTests
-
-    <TearDown>
-    Public Sub CloseWindows()
-        For Each f In Application.OpenForms.OfType(Of Class_Room)().ToList()
-            f.Close()
-        Next
-    End Sub
+    Inherits WindowTests
 
     <Test>
     Public Sub TheListOffersTheDrivesAndChoosingOneShowsItsInfo()

@@ -14,7 +14,7 @@ Public Class FillTests
 
     <TearDown>
     Public Sub CloseAndClear()
-        f.Close()
+        f?.Close()
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
     End Sub
 

@@ -80,3 +80,15 @@ Module Harness
     End Sub
 
 End Module
+
+' Closes the windows that a test opened.
+Public MustInherit Class WindowTests
+
+    <TearDown>
+    Public Sub CloseWindows()
+        For Each f In Application.OpenForms.OfType(Of Class_Room)().ToList()
+            f.Close()
+        Next
+    End Sub
+
+End Class
