@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ' Drives Class_Room the way a user does: one window on the test thread, message boxes answered by
 ' a timer, and actions timed against the message loop that the program itself pumps.
 <Assembly: Apartment(Threading.ApartmentState.STA)>
