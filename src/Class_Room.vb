@@ -174,9 +174,9 @@ Public Class Class_Room
 
     Private Sub Form_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
-        ' While a run is in progress inside Start_Button_Click, closing is refused. A user close
-        ' during a run requests a stop instead.
-        If runState <> 0 Then
+        ' While a run, or the sleep countdown after it, is in progress inside Start_Button_Click,
+        ' closing is refused. A user close during a run requests a stop instead.
+        If runState <> 0 OrElse Button1_Start.Enabled = False Then
             e.Cancel = True
         End If
 
@@ -323,6 +323,8 @@ Public Class Class_Room
         For i = 0 To threadNum - 1
             ' A slot whose worker is still alive is not started a second time.
             If liveTH(i) = 0 Then
+                ' Marked live at once, so that ChangePriority below reaches the new worker too.
+                liveTH(i) = 1
                 thread(i) = New System.Threading.Thread(AddressOf RandomThread)
                 thread(i).Start()
                 thread(i).Priority = System.Threading.ThreadPriority.Highest
@@ -882,7 +884,7 @@ NEXTA:
 
                     ' The bound is computed once, when the loop starts, from the free space left
                     ' by the previous phase.
-                    For k = 1 To di.AvailableFreeSpace / SIZE_SEC
+                    For k = 1 To di.AvailableFreeSpace \ SIZE_SEC
                         If wrMode = 1 Then
                             dat = sdat00
                         ElseIf wrMode = 2 Then
@@ -1282,7 +1284,7 @@ NEXTA:
                         IO.FileMode.Append, IO.FileAccess.Write,
                         IO.FileShare.Read, SIZE_SEC, System.IO.FileOptions.WriteThrough)
 
-                    For k = 1 To di.AvailableFreeSpace / SIZE_SEC
+                    For k = 1 To di.AvailableFreeSpace \ SIZE_SEC
                         If wrMode = 1 Then
                             dat = sdat00
                         ElseIf wrMode = 2 Then

@@ -25,6 +25,8 @@ Public Class FillTests
     <Test>
     Public Sub AFillOfAnotherFormatWritesNewFilesUntilTheDriveIsFull()
         Leave(folder, 8000000)
+        ' Free space ends 3 KB past a multiple of 4 KB, as the stand-in's 1 KB blocks allow.
+        File.WriteAllBytes(folder & "/pad", New Byte(CInt((New DriveInfo("/").AvailableFreeSpace - 3072) Mod 4096) - 1) {})
         Start(f)
         Assert.That(New DriveInfo("/").AvailableFreeSpace, [Is].LessThan(512))
         Assert.That(Directory.GetFiles(folder, "©©*.dat"), [Is].Not.Empty)
@@ -92,17 +94,24 @@ Public Class FillTests
     <Test>
     Public Sub MoreThreadsDuringAFillStartWorkersAndCapThePriority()
         Leave(folder, 500000000)
-        Dim live As Integer, priority As Object = Nothing
+        Dim live As Integer, priority As Object = Nothing, first As Object = Nothing, priorities As Object = Nothing
+        Dim workers = CType(Field(f, "thread"), Threading.Thread())
         Start(f, tick:=Function()
-                           If f.ComboBox3.SelectedItem = 1 Then f.ComboBox3.SelectedItem = Environment.ProcessorCount
+                           If f.ComboBox3.SelectedItem = 1 Then
+                               first = workers(0).Priority
+                               f.ComboBox3.SelectedItem = Environment.ProcessorCount
+                           End If
                            live = CType(Field(f, "liveTH"), Integer()).Sum()
                            If live < Environment.ProcessorCount Then Return False
                            priority = f.ComboBox4.SelectedItem
+                           priorities = workers.Select(Function(t) t.Priority).ToArray()
                            f.Button1_Start.PerformClick()
                            Return True
                        End Function)
         Assert.That(live, [Is].EqualTo(Environment.ProcessorCount))
         Assert.That(priority, [Is].EqualTo("N-"))
+        Assert.That(first, [Is].EqualTo(Threading.ThreadPriority.Normal))
+        Assert.That(priorities, Has.All.EqualTo(Threading.ThreadPriority.BelowNormal))
     End Sub
 
     <Test>
