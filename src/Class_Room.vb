@@ -74,7 +74,7 @@ Public Class Class_Room
 
         Dim i, j As Integer
         rr = New Random
-        Dim Uninstaller As String
+        Dim codePackPath As String
 
         InitRnd()
         Call RndNextBytes(sdatrp, SIZE_SEC)
@@ -149,12 +149,12 @@ Public Class Class_Room
             Me.Text = "HDD FILLER うめるちゃん v1.3.1 @64bit"
         End If
 
-        'Check installer
-        Uninstaller = My.Application.Info.DirectoryPath & "\Microsoft.WindowsAPICodePack"
+        'Check taskbar library
+        codePackPath = My.Application.Info.DirectoryPath & "\Microsoft.WindowsAPICodePack"
         ' The taskbar library is used only when both of its DLLs sit beside the executable; "*" in
         ' the title marks that.
-        If System.IO.File.Exists(Uninstaller & ".dll") = True _
-        AndAlso System.IO.File.Exists(Uninstaller & ".Shell.dll") = True Then
+        If System.IO.File.Exists(codePackPath & ".dll") = True _
+        AndAlso System.IO.File.Exists(codePackPath & ".Shell.dll") = True Then
             APICodePack = True
             Me.Text &= "*"
         Else
@@ -371,7 +371,7 @@ Public Class Class_Room
     End Sub
 
     ' Check Change
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckS3.CheckedChanged
+    Private Sub CheckS3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckS3.CheckedChanged
         infoCnt = MAX_INFO
     End Sub
 
@@ -536,16 +536,16 @@ Public Class Class_Room
     Private Function HddWrite() As Boolean
 
         Dim i, cnt, j, k, l As Integer
-        Dim zeroCnt As Integer = 0
+        Dim passCnt As Integer = 0
         Dim fileName As String
         Dim dat As Byte()
         ReDim dat(SIZE_SEC - 1)
         Dim sw As New Stopwatch
-        Dim worker As Double
+        Dim speed As Double
         Dim total As Double = 0
         Dim usTotal As Long
         Dim avHDD As Long
-        Dim huCnt As UInteger
+        Dim notReadyCnt As UInteger
         Dim infoStr1, infoStr2 As String
         Dim progCnt As Integer = 0
         Dim s, perc, i2 As Integer
@@ -586,7 +586,7 @@ Public Class Class_Room
                         IO.FileShare.Read, buffSize, System.IO.FileOptions.WriteThrough)
 
                 Do While True
-                    huCnt = 0
+                    notReadyCnt = 0
                     Select Case True
                         ' The pattern is read from the radio buttons on every pass, so it can
                         ' change during a run.
@@ -658,9 +658,9 @@ Public Class Class_Room
 NCNT:
                                 cnt = 1
 w1:
-                                ' Waits for any slot a worker has refilled. huCnt counts at most
-                                ' one miss per sector, because cnt is cleared after the first
-                                ' failed scan.
+                                ' Waits for any slot a worker has refilled. notReadyCnt counts at
+                                ' most one miss per sector, because cnt is cleared after the
+                                ' first failed scan.
                                 For i = 0 To threadNum - 1
                                     If usedTH(i) = 0 Then
                                         dat = sdat(i)
@@ -669,7 +669,7 @@ w1:
                                         GoTo NEXT_J
                                     End If
                                 Next
-                                If cnt <> 0 Then huCnt += 1
+                                If cnt <> 0 Then notReadyCnt += 1
                                 cnt = 0
                                 System.Threading.Thread.Sleep(0)
                                 GoTo w1
@@ -681,11 +681,11 @@ NEXT_J:
                             cnt = 0
                             For j = 1 To 250
                                 ' Repeat mode never waits. It cycles through the slots and writes
-                                ' whatever each holds, and counts in huCnt every sector whose
+                                ' whatever each holds, and counts in notReadyCnt every sector whose
                                 ' buffer was not refilled yet and so repeats older data.
                                 If threadNum <> 0 Then
                                     If cnt >= threadNum Then cnt = 0
-                                    If usedTH(cnt) Then huCnt += 1
+                                    If usedTH(cnt) Then notReadyCnt += 1
                                     dat = sdat(cnt)
                                     fs.Write(dat, 0, dat.Length)
                                     usedTH(cnt) = 1
@@ -706,20 +706,20 @@ NEXT_J:
                         End If
                         System.Windows.Forms.Application.DoEvents()
                     Next
-                    zeroCnt += 1
+                    passCnt += 1
 
                     ' Calculation of writing speed
-                    worker = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000)
+                    speed = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000)
 
                     avHDD = di.AvailableFreeSpace
 
                     If infoCnt <> 0 Then
-                        infoStr1 = "*" & zeroCnt & " " & worker.ToString("0.0") & "MB/s "
+                        infoStr1 = "*" & passCnt & " " & speed.ToString("0.0") & "MB/s "
 
                         ' Shows the first and last 4 bytes of the last sector written, in hex.
                         infoStr1 &= System.BitConverter.ToString(dat, 0, 4) & " " &
                                    System.BitConverter.ToString(dat, SIZE_SEC - 4, 4) &
-                            "  NotReady = " & huCnt & vbCrLf
+                            "  NotReady = " & notReadyCnt & vbCrLf
                         infoStr2 = "  残り " & avHDD \ SIZE_1GB & "GB TH"
                         For i2 = 0 To max_TH
                             infoStr2 &= " " & (i2 + 1) & ":" & rndSetCnt(i2)
@@ -733,8 +733,8 @@ NEXT_J:
                     For i2 = 0 To max_TH : rndSetCnt(i2) = 0 : Next
 
                     ' Update display every 5 iterations
-                    total += worker
-                    If zeroCnt Mod 5 = 0 Then
+                    total += speed
+                    If passCnt Mod 5 = 0 Then
                         total /= 5
                         ' Remaining time uses the 5-pass average with 30% added. 100,000,000,000
                         ' bytes free at 100 MB/s gives 100e9 x 1.3 / 1,024,000,000 / 0.1, about
@@ -963,16 +963,16 @@ Finish:
     Private Function HddWrite_FAT() As Boolean
 
         Dim i, cnt, j, k, l As Integer
-        Dim zeroCnt As Integer = 0
+        Dim passCnt As Integer = 0
         Dim fileName As String
         Dim dat As Byte()
         ReDim dat(SIZE_SEC - 1)
         Dim sw As New Stopwatch
-        Dim worker As Double
+        Dim speed As Double
         Dim total As Double = 0
         Dim usTotal As Long
         Dim avHDD As Long
-        Dim huCnt As UInteger
+        Dim notReadyCnt As UInteger
         Dim infoStr1, infoStr2 As String
         Dim progCnt As Integer = 0
         Dim s, perc, i2 As Integer
@@ -1014,7 +1014,7 @@ Finish:
                         IO.FileShare.Read, buffSize, System.IO.FileOptions.WriteThrough)
 
 
-                    huCnt = 0
+                    notReadyCnt = 0
                     Select Case True
                         Case RadioButton00.Checked
                             wrMode = 1
@@ -1087,7 +1087,7 @@ w1:
                                         GoTo NEXT_J
                                     End If
                                 Next
-                                If cnt <> 0 Then huCnt += 1
+                                If cnt <> 0 Then notReadyCnt += 1
                                 cnt = 0
                                 System.Threading.Thread.Sleep(0)
                                 GoTo w1
@@ -1100,7 +1100,7 @@ NEXT_J:
                             For j = 1 To 250
                                 If threadNum <> 0 Then
                                     If cnt >= threadNum Then cnt = 0
-                                    If usedTH(cnt) Then huCnt += 1
+                                    If usedTH(cnt) Then notReadyCnt += 1
                                     dat = sdat(cnt)
                                     fs.Write(dat, 0, dat.Length)
                                     usedTH(cnt) = 1
@@ -1118,19 +1118,19 @@ NEXT_J:
                         End If
                         System.Windows.Forms.Application.DoEvents()
                     Next
-                    zeroCnt += 1
+                    passCnt += 1
 
                     ' Calculation of writing speed
-                    worker = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000)
+                    speed = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000)
 
                     avHDD = di.AvailableFreeSpace
 
                     If infoCnt <> 0 Then
-                        infoStr1 = "*" & zeroCnt & " " & worker.ToString("0.0") & "MB/s "
+                        infoStr1 = "*" & passCnt & " " & speed.ToString("0.0") & "MB/s "
 
                         infoStr1 &= System.BitConverter.ToString(dat, 0, 4) & " " &
                                    System.BitConverter.ToString(dat, SIZE_SEC - 4, 4) &
-                            "  NotReady = " & huCnt & vbCrLf
+                            "  NotReady = " & notReadyCnt & vbCrLf
                         infoStr2 = "  残り " & avHDD \ SIZE_1GB & "GB TH"
                         For i2 = 0 To max_TH
                             infoStr2 &= " " & (i2 + 1) & ":" & rndSetCnt(i2)
@@ -1143,8 +1143,8 @@ NEXT_J:
                     For i2 = 0 To max_TH : rndSetCnt(i2) = 0 : Next
 
                     ' Update display every 5 iterations
-                    total += worker
-                    If zeroCnt Mod 5 = 0 Then
+                    total += speed
+                    If passCnt Mod 5 = 0 Then
                         total /= 5
                         dtEnd = DateTime.Now.AddSeconds(di.AvailableFreeSpace * 1.3 / SIZE_1GB / (total / 1000))
                         TextBox1.Text = dtStart.ToString & " - " & dtEnd.ToString & " @" & total.ToString("0.0") & "MB/s"
@@ -1444,10 +1444,10 @@ ENDMCA:
     '(NO_FMT)
     Private Function HddNoWrite() As Boolean
         Dim i As Integer
-        Dim worker As Double
+        Dim speed As Double
         Dim usTotal As Long = 0
         Dim cnt, k, j, l As Integer
-        Dim huCnt As Long
+        Dim notReadyCnt As Long
         Dim infoStr1, infoStr2 As String
         Dim dat As Byte()
         ReDim dat(SIZE_SEC - 1)
@@ -1463,7 +1463,7 @@ ENDMCA:
 ' Load test. 100 x 1000 x 250 sectors stand for 100 SIZE_1GB passes, so usTotal grows by 100 and
 ' the speed is scaled by 100. Nothing is written, and the loop runs until runState is 3.
 Restart:
-        huCnt = 0
+        notReadyCnt = 0
         sw.Reset()
         sw.Start()
         For k = 1 To 100
@@ -1486,7 +1486,7 @@ w1:
                             GoTo NEXT_J
                         End If
                     Next
-                    If cnt <> 0 Then huCnt += 1
+                    If cnt <> 0 Then notReadyCnt += 1
                     cnt = 0
                     System.Threading.Thread.Sleep(0)
                     GoTo w1
@@ -1504,11 +1504,11 @@ NEXT_J:
         usTotal += 100
 
         ' Calculation of writing speed
-        worker = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000) * 100
+        speed = SIZE_1GB / 1024 / 1024 / (sw.ElapsedMilliseconds / 1000) * 100
 
-        infoStr1 = "*" & usTotal & "GB " & worker.ToString("0.0") & "MB/s "
+        infoStr1 = "*" & usTotal & "GB " & speed.ToString("0.0") & "MB/s "
 
-        infoStr1 &= System.BitConverter.ToString(dat, 0, 4) & " " & System.BitConverter.ToString(dat, SIZE_SEC - 4, 4) & "  NotReady = " & huCnt & vbCrLf
+        infoStr1 &= System.BitConverter.ToString(dat, 0, 4) & " " & System.BitConverter.ToString(dat, SIZE_SEC - 4, 4) & "  NotReady = " & notReadyCnt & vbCrLf
         infoStr2 = "  TH"
         For i = 0 To max_TH
             infoStr2 &= " " & (i + 1) & ":" & rndSetCnt(i)
@@ -1517,7 +1517,7 @@ NEXT_J:
         infoStr2 &= vbCrLf
         TextBox2.AppendText(infoStr1 & infoStr2)
 
-        TextBox1.Text = dtStart.ToString & " - " & worker.ToString("0.0") & "MB/s "
+        TextBox1.Text = dtStart.ToString & " - " & speed.ToString("0.0") & "MB/s "
 
         For i = 0 To max_TH : rndSetCnt(i) = 0 : Next
 
