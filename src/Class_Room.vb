@@ -63,7 +63,6 @@ Public Class Class_Room
     Dim dtStart As DateTime
     Dim dtEnd As DateTime
     Dim finishFlag As Integer
-    Dim result As Boolean
     Dim infoCnt As Integer = 100
     Dim APICodePack As Boolean
     Dim xx(max_TH), yy(max_TH), zz(max_TH), ww(max_TH) As UInteger
@@ -72,7 +71,7 @@ Public Class Class_Room
 
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim i, j As Integer
+        Dim i As Integer
         rr = New Random
         Dim codePackPath As String
 
@@ -189,8 +188,6 @@ Public Class Class_Room
     End Sub
 
     Private Sub Form_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-
-        Dim i As Integer
 
         ' Zero makes every worker leave its loop.
         threadNum = 0
