@@ -338,29 +338,29 @@ Public Class Class_Room
     End Sub
 
     Private Sub ChangePriority()
-        Dim i, priority As Integer
+        Dim i As Integer
+        Dim priority As System.Threading.ThreadPriority
 
         Select Case ComboBox4.SelectedItem
             Case "H"
-                priority = 4
+                priority = System.Threading.ThreadPriority.Highest
             Case "N+"
-                priority = 3
+                priority = System.Threading.ThreadPriority.AboveNormal
             Case "N"
-                priority = 2
+                priority = System.Threading.ThreadPriority.Normal
             Case "N-"
-                priority = 1
+                priority = System.Threading.ThreadPriority.BelowNormal
             Case "L"
-                priority = 0
+                priority = System.Threading.ThreadPriority.Lowest
         End Select
 
         ' When workers occupy every processor, their priority is capped at below normal. Setting
         ' the combo here raises its change event again, which then stays at "N-".
-        If threadNum >= Environment.ProcessorCount AndAlso priority > 1 Then
-            priority = 1
+        If threadNum >= Environment.ProcessorCount AndAlso priority > System.Threading.ThreadPriority.BelowNormal Then
+            priority = System.Threading.ThreadPriority.BelowNormal
             ComboBox4.SelectedItem = "N-"
         End If
 
-        ' Values 0 to 4 match ThreadPriority Lowest to Highest.
         For i = 0 To threadNum - 1
             If liveTH(i) <> 0 Then thread(i).Priority = priority
         Next
@@ -782,7 +782,7 @@ NEXT_J:
                     ' This phase writes 250 sectors (1,024,000 bytes) per round with a SIZE_1MB
                     ' buffer. It ends once less than 2,048,000 bytes are free, and prints a dot
                     ' every 25 rounds.
-                    If avHDD < 1024 * 2000 Then GoTo NEXTA
+                    If avHDD < SIZE_1MB * 2 Then GoTo NEXTA
                     If wrMode = 1 Then
 
                         For j = 1 To 250
@@ -873,7 +873,7 @@ NEXTA:
                     wrMode = 4
             End Select
 
-            If di.AvailableFreeSpace >= 4096 Then
+            If di.AvailableFreeSpace >= SIZE_SEC Then
                 System.Threading.Thread.Sleep(1000)
                 Using fs4 As New System.IO.FileStream(fileName,
                         IO.FileMode.Append, IO.FileAccess.Write,
@@ -1186,7 +1186,7 @@ NEXT_J:
                         progCnt = perc
                     End If
 
-                    If avHDD < 1024 * 2000 Then GoTo NEXTA
+                    If avHDD < SIZE_1MB * 2 Then GoTo NEXTA
                     If wrMode = 1 Then
 
                         For j = 1 To 250
@@ -1276,7 +1276,7 @@ NEXTA:
                     wrMode = 4
             End Select
 
-            If di.AvailableFreeSpace >= 4096 Then
+            If di.AvailableFreeSpace >= SIZE_SEC Then
                 Using fs4 As New System.IO.FileStream(fileName,
                         IO.FileMode.Append, IO.FileAccess.Write,
                         IO.FileShare.Read, SIZE_SEC, System.IO.FileOptions.WriteThrough)
